@@ -1,7 +1,7 @@
 INSERT INTO staff VALUES (1, 'Somchai');
 INSERT INTO productlevel VALUES (1, 'Main Store'), (2, 'Branch Store');
--- role 1 may view inventory 1; role 2 has no inventory and no item
-INSERT INTO staffroleinventory VALUES (1, 1);
+-- role 1 may view inventory 1; role 2 inventory 2, and has no item
+INSERT INTO staffroleinventory VALUES (1, 1), (2, 2);
 INSERT INTO property VALUES (1, 1);
 INSERT INTO permissiongroup VALUES (1, 1, 'Purchasing'), (1, 2, 'จัดซื้อ'), (2, 1, 'Transfer'), (2, 2, 'โอนสินค้า'),
     (24, 1, 'Reports'), (24, 2, 'รายงาน');
