@@ -1,4 +1,4 @@
-INSERT INTO staff VALUES (1, 'Somchai');
+INSERT INTO staff VALUES (1, 'Somchai', 1), (2, 'Somsak', 2);
 INSERT INTO productlevel VALUES (1, 'Main Store'), (2, 'Branch Store');
 -- role 1 may view inventory 1; role 2 inventory 2, and has no item
 INSERT INTO staffroleinventory VALUES (1, 1), (2, 2);

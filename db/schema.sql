@@ -1,5 +1,5 @@
 DROP TABLE IF EXISTS staff, productlevel, staffroleinventory, property, permissiongroup, permissionitem, staffrolepermission, documenttype, transfergroup;
-CREATE TABLE staff (StaffID INT PRIMARY KEY, StaffName VARCHAR(100) NOT NULL);
+CREATE TABLE staff (StaffID INT PRIMARY KEY, StaffName VARCHAR(100) NOT NULL, StaffRoleID INT NOT NULL);
 CREATE TABLE productlevel (ProductLevelID INT PRIMARY KEY, ProductLevelName VARCHAR(100) NOT NULL);
 CREATE TABLE staffroleinventory (StaffRoleID INT NOT NULL, ProductLevelID INT NOT NULL, PRIMARY KEY (StaffRoleID, ProductLevelID));
 CREATE TABLE property (HasTemplateFeature INT NOT NULL, HasPrefinishFeature INT NOT NULL);

@@ -67,8 +67,8 @@ Public Class UserControl_Menu
             staffID = Request.QueryString("StaffID")
         End If
 
-        If Request.QueryString("StaffRoleID") IsNot Nothing And IsNumeric(Request.QueryString("StaffRoleID")) Then
-            staffRoleID = Request.QueryString("StaffRoleID")
+        If Session("StaffRoleID") IsNot Nothing Then
+            staffRoleID = Session("StaffRoleID")
         End If
 
         Dim i As Integer
@@ -273,5 +273,9 @@ Public Class UserControl_Menu
 
         Me.navMenu.InnerHtml = strQuery
 
+    End Sub
+
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
+        objCnn.Close()
     End Sub
 End Class

@@ -5,6 +5,7 @@ Public Class MenuTests
     Private Const Item As String = "<a class=""icon-action-newdoc"" href=""/inventory/item.aspx?id="
 
     Private Const Blank As String = "target=""_blank"""
+    Private Const Connection As String = "Server=127.0.0.1;Database=inventory;Uid=inventory;Pwd=inventory;SslMode=None"
 
     Private Shared Function GetPage(ByVal strQuery As String) As String
         Return Client.GetStringAsync("http://127.0.0.1:8080/inventory/default.aspx?" & strQuery).Result
@@ -15,7 +16,7 @@ Public Class MenuTests
     End Function
 
     Private Shared Sub SetProperty(ByVal template As Integer, ByVal prefinish As Integer)
-        Using objCnn As New MySqlConnection("Server=127.0.0.1;Database=inventory;Uid=inventory;Pwd=inventory;SslMode=None")
+        Using objCnn As New MySqlConnection(Connection)
             objCnn.Open()
             Dim objCmd As New MySqlCommand("UPDATE property SET HasTemplateFeature = @Template, HasPrefinishFeature = @Prefinish", objCnn)
             objCmd.Parameters.AddWithValue("@Template", template)
@@ -113,6 +114,24 @@ Public Class MenuTests
         Assert.Contains("<a>จัดซื้อ</a>", html)
         Assert.Contains(">ตรวจนับสินค้า</a>", html)
         Assert.Contains(">ใบขอเบิกครัว</a>", html)
+        'Staff 2 has role 2: a role edited in the address bar gives no more
+        html = GetPage("LangID=1&StaffID=2&StaffRoleID=1&InvenID=1")
+        Assert.Contains(">Inventory Name: <", html)
+        Assert.Contains("<div id=""Menu_navMenu""></div>", html)
+    End Sub
+
+    'Each load gives its connection back, so the application holds one at most
+    <Fact>
+    Public Sub MenuGivesItsConnectionBack()
+        Dim i As Integer
+        For i = 1 To 20
+            GetPage(Query)
+        Next
+        Using objCnn As New MySqlConnection(Connection)
+            objCnn.Open()
+            Dim objCmd As New MySqlCommand("SELECT COUNT(*) FROM information_schema.PROCESSLIST WHERE USER = 'inventory' AND ID <> CONNECTION_ID()", objCnn)
+            Assert.True(objCmd.ExecuteScalar() <= 1)
+        End Using
     End Sub
 
     'The defaults are LangID 1, StaffID 2 and StaffRoleID 2; role 2 has no permitted item, so no menu
