@@ -38,24 +38,6 @@ Public Class UserControl_Menu
 
     Private ReceiveSetting As New PropertyValue_Data
 
-    '''<summary>
-    '''Profile property.
-    '''</summary>
-    Protected ReadOnly Property Profile() As System.Web.Profile.DefaultProfile
-        Get
-            Return CType(Me.Context.Profile, System.Web.Profile.DefaultProfile)
-        End Get
-    End Property
-
-    '''<summary>
-    '''ApplicationInstance property.
-    '''</summary>
-    Protected ReadOnly Property ApplicationInstance() As System.Web.HttpApplication
-        Get
-            Return Me.Context.ApplicationInstance
-        End Get
-    End Property
-
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         objCnn = objDB.EstablishConnection()
 
